@@ -161,7 +161,7 @@ Partial Public Class FactorPrintM
 
     End Function
 
-    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 

@@ -41,7 +41,7 @@ Partial Public Class FactorPrintM
 
         WindowState = FormWindowState.Maximized
     End Sub
-    Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs) Handles btnPrint.Click
         PrintDialog1.AllowCurrentPage = True
         PrintDialog1.AllowSelection = False
         PrintDialog1.AllowSomePages = True
@@ -113,8 +113,8 @@ Partial Public Class FactorPrintM
     ''' Each call prints one page and then advances cbPageNumber, so the next call gets the next
     ''' page. cbPageNumber is left on the last page printed.
     ''' </summary>
-    Private Sub PrintDocument1_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
-        DrawItems(e.Graphics, False)
+    Private Sub PrintDocument1_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
+        DrawPage(e.Graphics, False)
         Dim MaxPage As Integer = dsMain.AccFactor(dsMain.AccFactor.Count - 1).ForeColor + dsMain.AccFactor(dsMain.AccFactor.Count - 1).BackColor
         Select Case PrintDocument1.PrinterSettings.PrintRange
             Case Drawing.Printing.PrintRange.AllPages

@@ -277,6 +277,7 @@ Partial Public Class FactorPrintM
                     ' PageScale multiplies every millimetre coordinate by ZoomRatio, which is
                     ' 1 on paper.
                     gr.PageScale = ZoomRatio
+                    If MonoScale > 0 Then UseMonoScale(gr)
 
                     ' The FactorImage background is drawn in preview only, stretched over the
                     ' whole paper. It is loaded from the file on every draw, and any failure

@@ -62,7 +62,7 @@ EndOfFunc:
         Return True
     End Function
     'رسم ستون متن
-    Function DrawText(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Container As Rectangle) As Boolean
+    Function DrawText(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Optional Container As Rectangle = Nothing) As Boolean
         Text = Text.Trim
         dt += 1
 

@@ -387,7 +387,7 @@ Partial Public Class FactorPrintM
         Painting = True
         Dim Current = cbPageNumber.SelectedIndex
         CalculatePages()
-        DrawItems(e.Graphics, True)
+        DrawPage(e.Graphics, True)
         Painting = False
     End Sub
 

@@ -13,12 +13,6 @@ Imports AccWinData
 Partial Public Class FactorPrintM
     Inherits BaseFormRad
 
-    ''' <summary>
-    ''' Screen pixels per millimetre at 96 DPI, 96 / 25.4 ≈ 3.78. Layout positions are kept in
-    ''' millimetres and converted with this.
-    ''' </summary>
-    Const DPM As Double = 96 / 25.4
-
 #Region "   Main Variables"
 
 
@@ -336,14 +330,14 @@ Partial Public Class FactorPrintM
         End If
     End Sub
 
-    Private Sub نمایشكلصفحهToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub نمایشكلصفحهToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miFullPage.Click
         SetAutoZoomRatio()
     End Sub
 
 #Region "   Preview Scroll Handler"
 
 
-    Private Sub pnlMain_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs)
+    Private Sub pnlMain_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles pnlMain.Scroll
         tspInfo.Text = " NewValue:" & e.NewValue.ToString() & " OldValue:" & e.OldValue.ToString() &
             " Type:" & e.Type.ToString() & " Orientation:" & e.ScrollOrientation.ToString()
     End Sub
@@ -360,7 +354,7 @@ Partial Public Class FactorPrintM
         SetLocations()
     End Sub
 
-    Private Sub miOptions_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub miOptions_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles miOptions.DropDownOpening
         ' The first six entries are fixed menu items. Stored layouts are rebuilt after them on
         ' every opening, so the list follows dsDefinition.
         While miOptions.DropDownItems.Count > 6 : miOptions.DropDownItems.RemoveAt(6) : End While
@@ -514,6 +508,12 @@ Partial Public Class FactorPrintM
     Partial Public Class RowComparer
         Inherits System.Collections.Generic.Comparer(Of dsFactor.ViwAccFactorDetailRow)
 
+        ''' <summary>
+        ''' Rows print in the order they were entered, that is by ID.
+        ''' </summary>
+        Public Overrides Function Compare(x As dsFactor.ViwAccFactorDetailRow, y As dsFactor.ViwAccFactorDetailRow) As Integer
+            Return x.ID.CompareTo(y.ID)
+        End Function
     End Class
 
 End Class

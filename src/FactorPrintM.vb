@@ -57,11 +57,11 @@ Partial Public Class FactorPrintM
     Private StrFormat As New StringFormat(StringFormatFlags.DirectionRightToLeft)
     ''' <summary>
     ''' These brushes and pens live as long as the form and are reused for every paint instead of
-    ''' being created per draw.
+    ''' being created per draw; only MyPen is replaced by DrawItems to suit the print format.
     ''' </summary>
     Private ReadOnly Brsh As New SolidBrush(Color.Black)
     Private ReadOnly GrayBrsh As New SolidBrush(Color.LightGray)
-    Private ReadOnly MyPen As New Pen(Color.Black, 0.5)
+    Private MyPen As New Pen(Color.Black, 0.5)
     Private ReadOnly ActivePen As New Pen(Color.Maroon, 1)
     Private _IsScreen As Boolean = False
     Dim nText As Integer = 0

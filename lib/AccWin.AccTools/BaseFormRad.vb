@@ -1,0 +1,6 @@
+''' <summary>
+''' Base of the program's forms.
+''' </summary>
+Public Class BaseFormRad
+    Inherits Form
+End Class

@@ -1,0 +1,90 @@
+' Hand-written typed DataSets: only the tables, columns and members that the print form and the data layer use.
+
+''' <summary>
+''' Small lists of the program; rows of Type 20 to 29 hold invoice print layouts.
+''' </summary>
+Partial Public Class dsApplication
+    Inherits DataSet
+
+    Public Class SmallListsDataTable
+        Inherits TypedTableBase(Of SmallListsRow)
+
+        Public Sub New()
+            TableName = "SmallLists"
+            Columns.Add("ID", GetType(Long))
+            Columns.Add("Type", GetType(Integer))
+            Columns.Add("Title", GetType(String))
+            Columns.Add("Description", GetType(String))
+            PrimaryKey = New DataColumn() {Columns("ID")}
+        End Sub
+
+        Default Public ReadOnly Property Item(Index As Integer) As SmallListsRow
+            Get
+                Return CType(Rows(Index), SmallListsRow)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Rows.Count
+            End Get
+        End Property
+
+        Public Function FindByID(ID As Long) As SmallListsRow
+            Return CType(Rows.Find(ID), SmallListsRow)
+        End Function
+
+        Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
+            Return New SmallListsRow(Builder)
+        End Function
+
+        Protected Overrides Function GetRowType() As Type
+            Return GetType(SmallListsRow)
+        End Function
+    End Class
+
+    Public Class SmallListsRow
+        Inherits TypedRow
+
+        Friend Sub New(Builder As DataRowBuilder)
+            MyBase.New(Builder)
+        End Sub
+
+        Public Property ID As Long
+            Get
+                Return CType(Me("ID"), Long)
+            End Get
+            Set(Value As Long)
+                Me("ID") = Value
+            End Set
+        End Property
+
+        Public Property Type As Integer
+            Get
+                Return CType(Me("Type"), Integer)
+            End Get
+            Set(Value As Integer)
+                Me("Type") = Value
+            End Set
+        End Property
+
+        Public Property Title As String
+            Get
+                Return Text("Title")
+            End Get
+            Set(Value As String)
+                Me("Title") = Value
+            End Set
+        End Property
+
+        Public Property Description As String
+            Get
+                Return Text("Description")
+            End Get
+            Set(Value As String)
+                Me("Description") = Value
+            End Set
+        End Property
+    End Class
+
+End Class
