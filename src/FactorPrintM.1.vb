@@ -240,6 +240,108 @@ Partial Public Class FactorPrintM
     End Sub
 
     ''' <summary>
+    ''' Hands a wheel or key event of MoveActiveItem to its own overload.
+    ''' </summary>
+    Private Sub MoveLocation(ByRef Loc As Rectangle, ByVal e As EventArgs, Optional Resize As Boolean = True)
+        If TypeOf e Is KeyEventArgs Then MoveLocation(Loc, DirectCast(e, KeyEventArgs), Resize) Else MoveLocation(Loc, DirectCast(e, MouseEventArgs), Resize)
+    End Sub
+
+    Private Sub MoveLocation(ByRef Loc As Integer, ByVal e As EventArgs)
+        If TypeOf e Is KeyEventArgs Then MoveLocation(Loc, DirectCast(e, KeyEventArgs)) Else MoveLocation(Loc, DirectCast(e, MouseEventArgs))
+    End Sub
+
+    Private Sub pnlPaper_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles pnlPaper.PreviewKeyDown
+        ' Arrow keys on the page edit the layout instead of moving the focus.
+        If e.KeyCode >= Keys.Left AndAlso e.KeyCode <= Keys.Down Then e.IsInputKey = True
+    End Sub
+
+    ''' <summary>
+    ''' Arrow keys move or resize the selected item; with Ctrl they select the next (Down, Left)
+    ''' or previous (Up, Right) item.
+    ''' </summary>
+    Private Sub FactorPrintM_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        If Not DefineFactor OrElse ActiveItem = ActiveItems.None OrElse ToolStrip1.ContainsFocus Then Exit Sub
+        If e.KeyCode < Keys.Left OrElse e.KeyCode > Keys.Down Then Exit Sub
+        If e.Control Then
+            Dim last = [Enum].GetValues(GetType(ActiveItems)).Cast(Of ActiveItems).Max()
+            ActiveItem += If(e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Left, 1, -1)
+            If ActiveItem > last Then ActiveItem = ActiveItems.Margin
+            If ActiveItem = ActiveItems.None Then ActiveItem = last
+            tspInfo.Text = ActiveItem.ToString
+            e.Handled = True
+            SetLocations()
+        Else
+            MoveActiveItem(e)
+        End If
+        BypassKey = e.Handled
+    End Sub
+
+    Private Sub miFont_Click(sender As Object, e As EventArgs) Handles miFontTitle.Click, miFontLable.Click, miFontValue.Click, miFontVerticalTitle.Click,
+            miFontSellerName.Click, miFontBuyerName.Click, miFontSummaryText.Click, miFontSummaryDigit.Click, miFontPayableText.Click, miFontPayableDigit.Click,
+            miFontPayableAlphabet.Click, miFontDescriptionlbl.Click, miFontDescription.Click, miFontDetailTitle.Click, miFontDetailText.Click, miFontDetailDigit.Click
+        ' The item's name after "miFont" names the font of the layout: miFontTitle edits TitleFont.
+        Dim fi = GetType(FactorDefinitionType).GetField(CType(sender, ToolStripItem).Name.Substring(6) & "Font", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+        FontSelect.Font = CType(fi.GetValue(ActiveFactor), Font)
+        If FontSelect.ShowDialog() = DialogResult.OK Then
+            fi.SetValue(ActiveFactor, FontSelect.Font)
+            SetLocations()
+        End If
+    End Sub
+
+    Private Sub miMargins_Click(sender As Object, e As EventArgs) Handles miMargins.Click
+        ActiveItem = ActiveItems.Margin
+        tspInfo.Text = RectToStr(ActiveFactor.Margin)
+        SetLocations()
+    End Sub
+
+    Private Sub miInitialState_Click(sender As Object, e As EventArgs) Handles miInitialState.Click, miInitialState2.Click
+        LoadDefalts(If(sender Is miInitialState2, 2, 1))
+        SetPictureSize()
+        SetLocations()
+    End Sub
+
+    Private Sub FactorPrintM_Leave(sender As Object, e As EventArgs) Handles Me.Leave
+        ' A press that started on the page ends without a drag; the selection stays, as on
+        ' pnlPaper_LostFocus when the focus leaves the form.
+        MouseDownStart.X = 0
+    End Sub
+
+    ''' <summary>
+    ''' Saves the layout into its SmallLists row, or a new row of this type and print series.
+    ''' </summary>
+    Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
+        Dim title = "الگوی چاپ " & FactorFormName(DefineType, 1) & If(DefineTypeAdd = 26, " (سری 2)", "")
+        Try
+            Using sl As New SmallList
+                ActiveID = sl.Save(ActiveID, DefineType + DefineTypeAdd, title, FormDefinition)
+            End Using
+        Catch ex As Exception
+            AzExceptionShow.Show(ex, "خطا", "امكان ذخیره الگوی چاپ وجود ندارد.")
+            ReportErrors(ex, "", True)
+            Exit Sub
+        End Try
+        Dim row = dsDefinition.FindByID(ActiveID)
+        If row Is Nothing Then
+            dsDefinition.Rows.Add(ActiveID, DefineType + DefineTypeAdd, title, FormDefinition)
+        Else
+            row.Description = FormDefinition
+        End If
+        tspHelp.Text = "الگوی چاپ ذخیره شد."
+    End Sub
+
+    Private Sub btnPagePrev_Click(sender As Object, e As EventArgs) Handles btnPagePrev.Click
+        If cbPageNumber.SelectedIndex > 0 Then cbPageNumber.SelectedIndex -= 1
+    End Sub
+
+    Private Sub btnPageNext_Click(sender As Object, e As EventArgs) Handles btnPageNext.Click
+        If cbPageNumber.SelectedIndex < cbPageNumber.Items.Count - 1 Then cbPageNumber.SelectedIndex += 1
+    End Sub
+
+    Private Sub cbPageNumber_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbPageNumber.SelectedIndexChanged
+        pnlPaper.Invalidate()
+    End Sub
+
+    ''' <summary>
     ''' Scale from millimetres to device pixels while a page is drawn under Mono, else 0.
     ''' </summary>
     Private MonoScale As Single = 0

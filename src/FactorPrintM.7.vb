@@ -104,8 +104,13 @@ Partial Public Class FactorPrintM
         ' This check comes after the hint is set, so the hint still appears when no item is
         ' selected or the wheel reports no movement.
         If Me.DesignMode = True OrElse ActiveItem = ActiveItems.None OrElse e.Delta = 0 Then Return
+        MoveActiveItem(e)
+    End Sub
 
-
+    ''' <summary>
+    ''' Moves or resizes the selected item, or its whole block, by a wheel or arrow-key event.
+    ''' </summary>
+    Private Sub MoveActiveItem(e As EventArgs)
         Select Case ActiveItem
             Case ActiveItems.Buyer
                 ' Selecting the buyer block moves every buyer field with it. Members get Resize
@@ -321,9 +326,9 @@ Partial Public Class FactorPrintM
             Case ActiveItems.SellerShenasLbl
                 MoveLocation(ActiveFactor.SellerShenasLblLoc, e)
             Case ActiveItems.SellType
-                MoveLocation(ActiveFactor.ValueSumLoc, e)
-            Case ActiveItems.ValueSum
                 MoveLocation(ActiveFactor.SellTypeLoc, e)
+            Case ActiveItems.ValueSum
+                MoveLocation(ActiveFactor.ValueSumLoc, e)
             Case ActiveItems.SellTypeLbl
                 MoveLocation(ActiveFactor.SellTypeLblLoc, e)
             Case ActiveItems.Sum
@@ -373,8 +378,8 @@ Partial Public Class FactorPrintM
                 MoveLocation(ActiveFactor.ValueWidth, e)
 
         End Select
-        ' Runs once per wheel event, after every field of a block has been shifted, and also when
-        ' no case matched.
+        ' Runs once per wheel or key event, after every field of a block has been shifted, and
+        ' also when no case matched.
         SetLocations()
     End Sub
 
