@@ -350,18 +350,43 @@ Partial Public Class FactorPrintM
     ''' Draws the page. Mono's GDI+ (libgdiplus) ignores PageScale and misplaces text in
     ''' millimetre page units, so under Mono the page is drawn in pixels under a world transform
     ''' of the same scale (UseMonoScale), with the layout's fonts shrunk by that scale while it
-    ''' draws; text and lines then come out as GDI+ draws them on Windows.
+    ''' draws; text and lines then come out as GDI+ draws them on Windows. Its printing surface
+    ''' also drops text drawn in a rectangle, so a printed page is drawn on a 200 dpi image first.
     ''' </summary>
     Private Sub DrawPage(gr As Graphics, IsScreen As Boolean)
         If Type.GetType("Mono.Runtime") Is Nothing Then
             DrawItems(gr, IsScreen)
-            Exit Sub
+        ElseIf IsScreen Then
+            DrawScaled(gr, True)
+        Else
+            Using bmp As New Bitmap(CInt(Paper.Width * 200 / 25.4), CInt(Paper.Height * 200 / 25.4))
+                bmp.SetResolution(200, 200)
+                Using bg = Graphics.FromImage(bmp)
+                    bg.Clear(Color.White)
+                    DrawScaled(bg, False)
+                End Using
+                gr.PageUnit = GraphicsUnit.Display
+                gr.DrawImage(bmp, 0, 0, CSng(Paper.Width / 0.254), CSng(Paper.Height / 0.254))
+            End Using
+            ' Mono hands CUPS a landscape page already turned, and with it the landscape option,
+            ' which turns the pages after the first once more; so CUPS is told of a wide page.
+            With PrintDocument1.DefaultPageSettings
+                If .Landscape Then
+                    .PaperSize = New Printing.PaperSize(.PaperSize.PaperName, .PaperSize.Height, .PaperSize.Width)
+                    .Landscape = False
+                End If
+            End With
         End If
+    End Sub
+
+    Private Sub DrawScaled(gr As Graphics, IsScreen As Boolean)
         MonoScale = CSng(gr.DpiX / 25.4 * If(IsScreen, ZoomRatio, 1))
         Dim fonts = GetType(FactorDefinitionType).GetFields().Where(Function(f) f.FieldType Is GetType(Font)).ToArray()
         Dim saved = fonts.Select(Function(f) CType(f.GetValue(ActiveFactor), Font)).ToArray()
+        ' libgdiplus sizes text at 96 dpi whatever the resolution of the surface.
+        Dim shrink = MonoScale * 96 / gr.DpiX
         For i = 0 To fonts.Length - 1
-            fonts(i).SetValue(ActiveFactor, New Font(saved(i).FontFamily, saved(i).Size / MonoScale, saved(i).Style, saved(i).Unit, saved(i).GdiCharSet))
+            fonts(i).SetValue(ActiveFactor, New Font(saved(i).FontFamily, saved(i).Size / shrink, saved(i).Style, saved(i).Unit, saved(i).GdiCharSet))
         Next
         Try
             DrawItems(gr, IsScreen)

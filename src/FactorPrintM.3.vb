@@ -85,6 +85,8 @@ Partial Public Class FactorPrintM
                 Exit For
             End If
         Next
+        ' The document prints with the page settings chosen above.
+        PrintDocument1.DefaultPageSettings = PrintDialog1.PrinterSettings.DefaultPageSettings
         ' Auto print skips the dialog and uses the printer's default range.
         If IsAutoPrint Then
             PrintDocument1.PrinterSettings = PrintDialog1.PrinterSettings
