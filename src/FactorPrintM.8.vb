@@ -426,7 +426,9 @@ Partial Public Class FactorPrintM
                         ' If the row did not arrive in dsMain, the current sample stays in place.
                         If IsNothing(dsMain.AccFactor.FindByID(ID)) Then Exit Sub
                         FactorRow = dsMain.AccFactor.FindByID(ID)
+                        FactorRows = {FactorRow}
                         ApplyOptions(FactorRow)
+                        SetLocations()
                         Exit Sub
                     End If
                 End While

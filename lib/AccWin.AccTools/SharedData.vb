@@ -52,21 +52,25 @@ Public Class SharedData
     End Property
 
     ''' <summary>
-    ''' The account at the four levels given, from a copy of the accounts read once (again with
-    ''' Reload). Nothing when there is none, unless ThrowIfMissing.
+    ''' The account at the four levels given, from a copy of the accounts read on first use;
+    ''' with Refresh, an account missing from the copy reads them again. Nothing when there is
+    ''' none, unless ThrowIfMissing.
     ''' </summary>
-    Public Shared Function FindAccListRow(TotalID As Integer, ControlID As Integer, DetailID1 As Integer, DetailID2 As Integer, Reload As Boolean, ThrowIfMissing As Boolean) As dsAccounts.AccListRow
-        If Accounts Is Nothing OrElse Reload Then
+    Public Shared Function FindAccListRow(TotalID As Integer, ControlID As Integer, DetailID1 As Integer, DetailID2 As Integer, Refresh As Boolean, ThrowIfMissing As Boolean) As dsAccounts.AccListRow
+        Dim row = FindAccount(TotalID, ControlID, DetailID1, DetailID2, Accounts Is Nothing)
+        If row Is Nothing AndAlso Refresh Then row = FindAccount(TotalID, ControlID, DetailID1, DetailID2, True)
+        If row Is Nothing AndAlso ThrowIfMissing Then Throw New KeyNotFoundException(String.Format("حساب {0}-{1}-{2}-{3} یافت نشد.", TotalID, ControlID, DetailID1, DetailID2))
+        Return row
+    End Function
+
+    Private Shared Function FindAccount(TotalID As Integer, ControlID As Integer, DetailID1 As Integer, DetailID2 As Integer, Read As Boolean) As dsAccounts.AccListRow
+        If Read Then
             Dim ds As New dsAccounts
             NewAdapter(NewCommand("Select * from AccList with(nolock)")).Fill(ds.AccList)
             NewAdapter(NewCommand("Select * from WarehouseInfo with(nolock)")).Fill(ds.WarehouseInfo)
             Accounts = ds
         End If
-        For Each row In Accounts.AccList
-            If row.TotalID = TotalID AndAlso row.ControlID = ControlID AndAlso row.DetailID1 = DetailID1 AndAlso row.DetailID2 = DetailID2 Then Return row
-        Next
-        If ThrowIfMissing Then Throw New KeyNotFoundException(String.Format("حساب {0}-{1}-{2}-{3} یافت نشد.", TotalID, ControlID, DetailID1, DetailID2))
-        Return Nothing
+        Return Accounts.AccList.FirstOrDefault(Function(r) r.TotalID = TotalID AndAlso r.ControlID = ControlID AndAlso r.DetailID1 = DetailID1 AndAlso r.DetailID2 = DetailID2)
     End Function
 
 End Class
