@@ -354,6 +354,16 @@ Partial Public Class FactorPrintM
     ''' also drops text drawn in a rectangle, so a printed page is drawn on a 200 dpi image first.
     ''' </summary>
     Private Sub DrawPage(gr As Graphics, IsScreen As Boolean)
+        ' DrawItems prints at zoom 1; the preview keeps its own.
+        Dim zoom = ZoomRatio
+        Try
+            DrawOn(gr, IsScreen)
+        Finally
+            ZoomRatio = zoom
+        End Try
+    End Sub
+
+    Private Sub DrawOn(gr As Graphics, IsScreen As Boolean)
         If Type.GetType("Mono.Runtime") Is Nothing Then
             DrawItems(gr, IsScreen)
         ElseIf IsScreen Then

@@ -98,6 +98,8 @@ Partial Public Class FactorPrintM
                         FactorRow.PersonName = ""
                     End Try
 
+                    If Not FactorRow.IsTypeNull Then DefineType = FactorRow.Type
+
                     Me.Text = "چاپ " & Common.FactorFormName(DefineType, 1)
 
                     ' Removes marker text from the row's own Description before printing. The
@@ -107,8 +109,6 @@ Partial Public Class FactorPrintM
                     If FactorRow.Description.Contains("<<<") Then FactorRow.Description = Regex.Replace(FactorRow.Description, "<<<.*>>>", "")
 
                     If FactorRow.Description.Contains("<<") Then FactorRow.Description = Regex.Replace(FactorRow.Description, "<<.*>>", "")
-
-                    If FactorRow.IsTypeNull Then DefineType = FactorRow.Type
 
                     ' When PrintAccCode is set, each row's OrderCode is overwritten in memory
                     ' with the code chosen by PrintCodeType. Value 0 uses the account code, 1

@@ -446,6 +446,7 @@ Partial Public Class FactorPrintM
         txtFileName.Text = txtFileName.Text.Trim()
         If txtFileName.Text.Length < 5 Then
             AzMsgBox.Show("اسم فایل الگوی چاپ باید بیش از 5 حرف باشد")
+            Exit Sub
         End If
         Dim filePathName As String = DefFilePath & "\" & txtFileName.Text & ".pdef"
         ' An existing file of the same name is removed first. If removal fails, nothing is written
@@ -481,6 +482,7 @@ Partial Public Class FactorPrintM
         txtFileName.Text = txtFileName.Text.Trim()
         If txtFileName.Text.Length < 5 Then
             AzMsgBox.Show("اسم فایل الگوی چاپ باید بیش از 5 حرف باشد")
+            Exit Sub
         End If
         Dim filePathName As String = DefFilePath & "\" & txtFileName.Text & ".pdef"
         ' A missing file stops here with a message, before any definition is replaced.
