@@ -16,7 +16,7 @@ Partial Public Class dsAccounts
     End Sub
 
     Public Class AccListDataTable
-        Inherits TypedTableBase(Of AccListRow)
+        Inherits TypedTable(Of AccListRow)
 
         Public Sub New()
             TableName = "AccList"
@@ -30,28 +30,12 @@ Partial Public Class dsAccounts
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Default Public ReadOnly Property Item(Index As Integer) As AccListRow
-            Get
-                Return CType(Rows(Index), AccListRow)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public Function FindByID(ID As Integer) As AccListRow
             Return CType(Rows.Find(ID), AccListRow)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New AccListRow(Builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(AccListRow)
         End Function
     End Class
 
@@ -127,7 +111,7 @@ Partial Public Class dsAccounts
     End Class
 
     Public Class WarehouseInfoDataTable
-        Inherits TypedTableBase(Of WarehouseInfoRow)
+        Inherits TypedTable(Of WarehouseInfoRow)
 
         Public Sub New()
             TableName = "WarehouseInfo"
@@ -139,28 +123,12 @@ Partial Public Class dsAccounts
             PrimaryKey = New DataColumn() {Columns("AccListID")}
         End Sub
 
-        Default Public ReadOnly Property Item(Index As Integer) As WarehouseInfoRow
-            Get
-                Return CType(Rows(Index), WarehouseInfoRow)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public Function FindByID(ID As Integer) As WarehouseInfoRow
             Return CType(Rows.Find(ID), WarehouseInfoRow)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New WarehouseInfoRow(Builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(WarehouseInfoRow)
         End Function
     End Class
 

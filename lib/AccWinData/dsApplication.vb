@@ -7,7 +7,7 @@ Partial Public Class dsApplication
     Inherits DataSet
 
     Public Class SmallListsDataTable
-        Inherits TypedTableBase(Of SmallListsRow)
+        Inherits TypedTable(Of SmallListsRow)
 
         Public Sub New()
             TableName = "SmallLists"
@@ -18,28 +18,12 @@ Partial Public Class dsApplication
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Default Public ReadOnly Property Item(Index As Integer) As SmallListsRow
-            Get
-                Return CType(Rows(Index), SmallListsRow)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public Function FindByID(ID As Long) As SmallListsRow
             Return CType(Rows.Find(ID), SmallListsRow)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New SmallListsRow(Builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(SmallListsRow)
         End Function
     End Class
 

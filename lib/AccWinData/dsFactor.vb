@@ -18,7 +18,7 @@ Partial Public Class dsFactor
     End Sub
 
     Public Class AccFactorDataTable
-        Inherits TypedTableBase(Of AccFactorRow)
+        Inherits TypedTable(Of AccFactorRow)
 
         Public Sub New()
             TableName = "AccFactor"
@@ -64,28 +64,12 @@ Partial Public Class dsFactor
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Default Public ReadOnly Property Item(Index As Integer) As AccFactorRow
-            Get
-                Return CType(Rows(Index), AccFactorRow)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public Function FindByID(ID As Integer) As AccFactorRow
             Return CType(Rows.Find(ID), AccFactorRow)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New AccFactorRow(Builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(AccFactorRow)
         End Function
     End Class
 
@@ -497,7 +481,7 @@ Partial Public Class dsFactor
     End Class
 
     Public Class ViwAccFactorDetailDataTable
-        Inherits TypedTableBase(Of ViwAccFactorDetailRow)
+        Inherits TypedTable(Of ViwAccFactorDetailRow)
 
         Public Sub New()
             TableName = "ViwAccFactorDetail"
@@ -531,28 +515,12 @@ Partial Public Class dsFactor
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Default Public ReadOnly Property Item(Index As Integer) As ViwAccFactorDetailRow
-            Get
-                Return CType(Rows(Index), ViwAccFactorDetailRow)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public Function FindByID(ID As Integer) As ViwAccFactorDetailRow
             Return CType(Rows.Find(ID), ViwAccFactorDetailRow)
         End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New ViwAccFactorDetailRow(Builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(ViwAccFactorDetailRow)
         End Function
     End Class
 
