@@ -12,10 +12,15 @@ Public Class SharedData
     Private Shared _daSmallLists As DbDataAdapter
     Private Shared Accounts As dsAccounts
 
+    Private Shared ReadOnly Property Setting As ConnectionStringSettings
+        Get
+            Return ConfigurationManager.ConnectionStrings("AccWin")
+        End Get
+    End Property
+
     Public Shared Function NewConnection() As DbConnection
-        Dim cs = ConfigurationManager.ConnectionStrings("AccWin")
-        Dim cn = DbProviderFactories.GetFactory(cs.ProviderName).CreateConnection()
-        cn.ConnectionString = cs.ConnectionString
+        Dim cn = DbProviderFactories.GetFactory(Setting.ProviderName).CreateConnection()
+        cn.ConnectionString = Setting.ConnectionString
         Return cn
     End Function
 
@@ -36,7 +41,7 @@ Public Class SharedData
     End Function
 
     Public Shared Function NewAdapter(Command As DbCommand) As DbDataAdapter
-        Dim da = DbProviderFactories.GetFactory(ConfigurationManager.ConnectionStrings("AccWin").ProviderName).CreateDataAdapter()
+        Dim da = DbProviderFactories.GetFactory(Setting.ProviderName).CreateDataAdapter()
         da.SelectCommand = Command
         Return da
     End Function
