@@ -16,6 +16,11 @@ Public MustInherit Class TypedTable(Of TRow As DataRow)
         End Get
     End Property
 
+    ''' <summary>The row whose primary key is ID, or Nothing.</summary>
+    Public Function FindByID(ID As Object) As TRow
+        Return CType(Rows.Find(ID), TRow)
+    End Function
+
     ''' <summary>
     ''' Arrays of rows that the table hands out (Select, GetChildRows) are arrays of TRow.
     ''' </summary>

@@ -30,10 +30,6 @@ Partial Public Class dsAccounts
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Public Function FindByID(ID As Integer) As AccListRow
-            Return CType(Rows.Find(ID), AccListRow)
-        End Function
-
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New AccListRow(Builder)
         End Function
@@ -122,10 +118,6 @@ Partial Public Class dsAccounts
             Columns.Add("Description", GetType(String))
             PrimaryKey = New DataColumn() {Columns("AccListID")}
         End Sub
-
-        Public Function FindByID(ID As Integer) As WarehouseInfoRow
-            Return CType(Rows.Find(ID), WarehouseInfoRow)
-        End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New WarehouseInfoRow(Builder)

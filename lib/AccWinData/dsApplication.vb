@@ -18,10 +18,6 @@ Partial Public Class dsApplication
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Public Function FindByID(ID As Long) As SmallListsRow
-            Return CType(Rows.Find(ID), SmallListsRow)
-        End Function
-
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New SmallListsRow(Builder)
         End Function

@@ -64,10 +64,6 @@ Partial Public Class dsFactor
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
 
-        Public Function FindByID(ID As Integer) As AccFactorRow
-            Return CType(Rows.Find(ID), AccFactorRow)
-        End Function
-
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New AccFactorRow(Builder)
         End Function
@@ -514,10 +510,6 @@ Partial Public Class dsFactor
             Columns.Add("SumInFactor", GetType(Decimal))
             PrimaryKey = New DataColumn() {Columns("ID")}
         End Sub
-
-        Public Function FindByID(ID As Integer) As ViwAccFactorDetailRow
-            Return CType(Rows.Find(ID), ViwAccFactorDetailRow)
-        End Function
 
         Protected Overrides Function NewRowFromBuilder(Builder As DataRowBuilder) As DataRow
             Return New ViwAccFactorDetailRow(Builder)
