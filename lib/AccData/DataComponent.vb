@@ -9,11 +9,16 @@ Public MustInherit Class DataComponent
 
     ''' <summary>The single number a query gives, 0 for no row or NULL.</summary>
     Protected Function Scalar(Sql As String, ParamArray NamesAndValues() As Object) As Long
+        Dim v = ScalarValue(Sql, NamesAndValues)
+        Return If(v Is Nothing OrElse IsDBNull(v), 0, CLng(v))
+    End Function
+
+    ''' <summary>The first value a query gives, Nothing for no row.</summary>
+    Protected Function ScalarValue(Sql As String, ParamArray NamesAndValues() As Object) As Object
         Using cmd = SharedData.NewCommand(Sql, NamesAndValues)
             cmd.Connection.Open()
             Try
-                Dim v = cmd.ExecuteScalar()
-                Return If(v Is Nothing OrElse IsDBNull(v), 0, CLng(v))
+                Return cmd.ExecuteScalar()
             Finally
                 cmd.Connection.Close()
             End Try

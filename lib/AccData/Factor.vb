@@ -31,12 +31,8 @@ Public Class Factor
 
     ''' <summary>The status text of the invoice's last sending to the tax system, or empty.</summary>
     Public Function GetStatus(ID As Long) As String
-        Using cmd = SharedData.NewCommand("Select Status from TaxSend with(nolock) where FactorID=@ID order by ID desc", "@ID", ID)
-            cmd.Connection.Open()
-            Dim s = cmd.ExecuteScalar()
-            cmd.Connection.Close()
-            Return If(TypeOf s Is String, s, String.Empty)
-        End Using
+        Dim s = ScalarValue("Select Status from TaxSend with(nolock) where FactorID=@ID order by ID desc", "@ID", ID)
+        Return If(TypeOf s Is String, s, String.Empty)
     End Function
 
     Public Function GetNumberByID(ID As Long) As Long
