@@ -56,7 +56,8 @@ Partial Public Class FactorPrintM
         PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
         Dim t As Drawing.Printing.PaperKind = Drawing.Printing.PaperKind.A4
         ' Paper is width x height in millimetres. A swapped pair means landscape. A3 is matched
-        ' only in portrait, so 420 x 297 falls through to the custom size.
+        ' only in portrait, so 420 x 297 falls through to the custom size, which PaperSize takes
+        ' in hundredths of an inch.
         If Paper.Width = 148 AndAlso Paper.Height = 210 Then
             t = Drawing.Printing.PaperKind.A5
             PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
@@ -74,13 +75,14 @@ Partial Public Class FactorPrintM
             PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
         Else
             t = Drawing.Printing.PaperKind.Custom
-            PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize("Custom", Paper.Width, Paper.Height)
+            PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize = New Drawing.Printing.PaperSize("Custom", CInt(Paper.Width / 0.254), CInt(Paper.Height / 0.254))
             PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
         End If
         ' The first printer paper of the matching kind replaces the size set above. If the printer
-        ' offers none, that size stays.
+        ' offers none, that size stays. A custom size always stays, as a printer's custom papers
+        ' may be of any size (CUPS lists one of 0 x 0).
         For Each pz As Drawing.Printing.PaperSize In PrintDialog1.PrinterSettings.PaperSizes
-            If pz.Kind = t Then
+            If pz.Kind = t AndAlso t <> Drawing.Printing.PaperKind.Custom Then
                 PrintDialog1.PrinterSettings.DefaultPageSettings.PaperSize = pz
                 Exit For
             End If

@@ -48,8 +48,10 @@ Partial Public Class FactorPrintM
         ' Standard draws with a 0.2 black pen and PrePrinted with a 0.1 grey one. Any other
         ' format type keeps the MyPen left from before.
         If ft = AccConfigurationValues.FactorFormatType.Standard Then
+            MyPen.Dispose()
             MyPen = New Pen(Color.Black, 0.2)
         ElseIf ft = AccConfigurationValues.FactorFormatType.PrePrinted Then
+            MyPen.Dispose()
             MyPen = New Pen(Color.Gray, 0.1)
         End If
 
@@ -162,7 +164,7 @@ Partial Public Class FactorPrintM
 
                         Using wh As New Warehouse
 
-                            If FactorRow.FromWarehouse = True Then
+                            If FactorRow.IsFromWarehouseNull OrElse FactorRow.FromWarehouse = True Then
 
                                 If Not FactorRow.IsFromWarehouseNull AndAlso FactorRow.FromWarehouse = True Then
                                     CreatedFrom = wh.GetNumberWarehouseByID(FactorRow.WarehouseID)
@@ -288,7 +290,11 @@ Partial Public Class FactorPrintM
                             tmp.Y = 0
                             tmp.Width = Paper.Width * DPM * ZoomRatio
                             tmp.Height = Paper.Height * DPM * ZoomRatio
-                            If .FactorImage.Trim.Length > 0 Then gr.DrawImage(Image.FromFile(.FactorImage.Trim), tmp)
+                            If .FactorImage.Trim.Length > 0 Then
+                                Using img = Image.FromFile(.FactorImage.Trim)
+                                    gr.DrawImage(img, tmp)
+                                End Using
+                            End If
                         Catch ex As Exception
                         End Try
                     End If
@@ -700,7 +706,7 @@ Partial Public Class FactorPrintM
                             ' toPage 0, 22 rows per page, SelectedIndex 2 and 50 rows: k is 44
                             ' and 6 rows remain, or 7 with haml. The height is then 10 + 7 × 8
                             ' = 66.
-                            Dim k As Integer = cbPageNumber.SelectedIndex * Math.Floor((WorkingHeigh - .DetailTitleHeight) / .ItemHeight)
+                            Dim k As Integer = (cbPageNumber.SelectedIndex - toPage) * Math.Floor((WorkingHeigh - .DetailTitleHeight) / .ItemHeight)
                             .DetailLoc.Height = Math.Min(WorkingHeigh, .DetailTitleHeight + (rws.Length - k + IIf(haml, 1, 0)) * .ItemHeight)
                             If .DetailLoc.Height < 0 Then .DetailLoc.Height = 0
                             ' Passes the gap between SummaryLoc.Top and the new table bottom
@@ -749,7 +755,7 @@ Partial Public Class FactorPrintM
                                 ' when the row is drawn, so the measured text and the drawn
                                 ' text match.
                                 If SharedData.AppConfig.Factor.PrintAccCode = 1 AndAlso digit.LastIndexOf("-") > 0 Then
-                                    digit = digit.Substring(digit.LastIndexOf("-") + 2)
+                                    digit = digit.Substring(Math.Min(digit.LastIndexOf("-") + 2, digit.Length))
                                 End If
 
                                 ms = gr.MeasureString(".." & digit, .DetailDigitFont, buy.Width, StrFormat)
@@ -855,7 +861,7 @@ Partial Public Class FactorPrintM
                     buy.Y += .DetailTitleHeight
                     buy.X = buy.Left +
                     .GrandTotalWidth + .MaliatAvarezWidth + .DiscontTotalWidth + .DiscontWidth + .DetailHamlWidth +
-                    .TotalPriceWidth + .DetailHamlWidth + .NetPriceWidth + .ZowjKolWidth + .ZowjInUnitLineWidth + .ValueWidth + .DescriptionWidth + .CodeWidth
+                    .TotalPriceWidth + .UnitWidth + .NetPriceWidth + .ZowjKolWidth + .ZowjInUnitLineWidth + .ValueWidth + .DescriptionWidth + .CodeWidth
                     buy.Height = buy.Height - .DetailTitleHeight
                     buy.Width = .DetailLoc.Width - buy.X
                     DrawRectangleFill(gr, buy)
@@ -1186,7 +1192,7 @@ Partial Public Class FactorPrintM
                                 digit = dr.OrderCode
 
                                 If SharedData.AppConfig.Factor.PrintAccCode = 1 AndAlso digit.LastIndexOf("-") > 0 Then
-                                    digit = digit.Substring(digit.LastIndexOf("-") + 2)
+                                    digit = digit.Substring(Math.Min(digit.LastIndexOf("-") + 2, digit.Length))
                                 End If
 
                                 buy.Width -= Phmax * ZoomRatio
@@ -1205,12 +1211,12 @@ Partial Public Class FactorPrintM
 
                         ' PrintForDarman moves a trailing "(…)" out of the title into its own
                         ' 35 × ZoomRatio cell on the left of the title. "Aspirin (A12)" prints
-                        ' "A12" there and "Aspirin " as the title. A title with no closing
-                        ' parenthesis gets a fixed placeholder in that cell.
+                        ' "A12" there and "Aspirin " as the title. A title without a closing
+                        ' parenthesis, or without its opening one, gets a fixed placeholder there.
                         If SharedData.AppConfig.Factor.PrintForDarman Then
 
                             Dim bra As String
-                            If tt.EndsWith(")") Then
+                            If tt.EndsWith(")") AndAlso tt.Contains("(") Then
                                 Dim br As Integer = tt.LastIndexOf("(")
                                 bra = tt.Substring(br + 1, tt.Length - br - 2)
                                 tt = tt.Substring(0, br)
@@ -2003,9 +2009,9 @@ Partial Public Class FactorPrintM
                                 buy.X = buy.Right
                                 buy.Width = .ValueWidth
                                 h -= .ValueWidth
-                                If SharedData.AppConfig.Factor.Use2Unit AndAlso SharedData.AppConfig.Factor.UniqueUnit Then
+                                If SharedData.AppConfig.Factor.Use2Unit AndAlso SharedData.AppConfig.Factor.UniqueUnit AndAlso rws.Length > 0 Then
                                     ' The quantity title names the first row's unit, as the
-                                    ' unit column title does.
+                                    ' unit column title does; with no rows it keeps the plain title.
                                     If DrawText(gr, False, .DetailTitleFont, buy, SharedData.AppConfig.Factor.ValueText & vbNewLine & "(" & rws(0).UnitName & ")") = False Then Exit Sub
                                 Else
                                     If DrawText(gr, False, .DetailTitleFont, buy, SharedData.AppConfig.Factor.ValueText & IIf(SharedData.AppConfig.Factor.Use2Unit, vbNewLine & SharedData.AppConfig.Factor.ValueText & " 2", "")) = False Then Exit Sub
@@ -2067,10 +2073,10 @@ Partial Public Class FactorPrintM
 
                                 If SharedData.AppConfig.Factor.Use2Unit Then
 
-                                    If SharedData.AppConfig.Factor.UniqueUnit Then
+                                    If SharedData.AppConfig.Factor.UniqueUnit AndAlso rws.Length > 0 Then
                                         ' The quantity totals leave out rows marked as
                                         ' services, and the unit names come from the first
-                                        ' row.
+                                        ' row, so an invoice without rows gets none.
                                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.ValueSum, .ValueFont, .ValueSumLoc, "جمع: " & sumValue2Body.ToString("#,#0.###;(#,#0.###);0") & " " & rws(0).UnitName & " معادل " & sumValue2Line.ToString("#,#0.###;(#,#0.###);0") & " " & rws(0).Unit2Name, .SummaryLoc) = False Then Exit Sub
                                     Else
                                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.ValueSum, .ValueFont, .ValueSumLoc, "جمع: " & sumValue2Body.ToString("#,#0.###;(#,#0.###);0") & " معادل " & sumValue2Line.ToString("#,#0.###;(#,#0.###);0"), .SummaryLoc) = False Then Exit Sub
@@ -2078,7 +2084,7 @@ Partial Public Class FactorPrintM
 
                                 Else
 
-                                    If SharedData.AppConfig.Factor.UniqueUnit Then
+                                    If SharedData.AppConfig.Factor.UniqueUnit AndAlso rws.Length > 0 Then
                                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.ValueSum, .ValueFont, .ValueSumLoc, "جمع: " & sumValue2Body.ToString("#,#0.###;(#,#0.###);0") & " " & rws(0).UnitName, .SummaryLoc) = False Then Exit Sub
                                     Else
                                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.ValueSum, .ValueFont, .ValueSumLoc, "جمع: " & sumValue2Body.ToString("#,#0.###;(#,#0.###);0"), .SummaryLoc) = False Then Exit Sub
@@ -2218,7 +2224,9 @@ Partial Public Class FactorPrintM
 
                                 End If
 
-                                DrawImage(gr, False, bs, Tools.[Shared].GenerateQRCode(dety.ToString, Color.Black, Color.White))
+                                Using qr = Tools.[Shared].GenerateQRCode(dety.ToString, Color.Black, Color.White)
+                                    DrawImage(gr, False, bs, qr)
+                                End Using
 
                             End If
 

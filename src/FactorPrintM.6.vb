@@ -11,8 +11,8 @@ Partial Public Class FactorPrintM
     '#Region "رسم"
     'رسم واتر مارک به صورت متن مورب
     Public Function DrawText45(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String) As Boolean
-        Text = Text.Trim
         If Text Is Nothing Then Return True
+        Text = Text.Trim
         If Loc.Height <= 2 AndAlso Not DefineFactor Then Return True
 
 
@@ -59,11 +59,11 @@ Partial Public Class FactorPrintM
         FN.Dispose() : FN = Nothing
         gr.RotateTransform(SharedData.AppConfig.Factor.WatermarkDegre + 10)
 EndOfFunc:
+        wtBrsh.Dispose()
         Return True
     End Function
     'رسم ستون متن
     Function DrawText(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Optional Container As Rectangle = Nothing) As Boolean
-        Text = Text.Trim
         dt += 1
 
         ' A zero or negative size becomes 5 x 3, so such fields pass the height check below and
@@ -72,6 +72,7 @@ EndOfFunc:
         If Loc.Height <= 0 Then Loc.Height = 3
 
         If Text Is Nothing Then Return True
+        Text = Text.Trim
         If Loc.Height <= 2 AndAlso Not DefineFactor Then Return True
         Dim brsh_ = Brsh
         ' A Container width of 0 turns off this check. A field outside its container is greyed on
@@ -114,8 +115,8 @@ EndOfFunc:
     End Function
     'رسم فاکتور مشتری
     Function DrawTextWithRec(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Container As Rectangle, MaxDigit As Integer) As Boolean
-        Text = Text.Trim
         dt += 1 : If Text Is Nothing Then Return True
+        Text = Text.Trim
         ' Rounds the width to a whole multiple of MaxDigit so every digit box gets the same width.
         ' For example, width 100 with 7 digits gives CInt(14.29) = 14 per box, so the width
         ' becomes 98.
@@ -224,6 +225,7 @@ EndOfFunc:
                         Next
                     Next
                     gr.DrawImage(WatermarkImage, rect.X, rect.Y, rect.Width, rect.Height) 'مهم غیر از این عبارت به خط زیر تبدیل نشود به دلیل همپوشانی حاشیه ها
+                    WatermarkImage.Dispose() : OLDImage.Dispose()
                 Catch ex As Exception
                     ReportErrors(ex, "", True)
                     azExceptionShow.Show(ex, "خطا", "وضعیت پیش بینی نشده احتمالا فایل داده شده تصویر نیست.")

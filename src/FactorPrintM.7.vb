@@ -7,29 +7,31 @@ Partial Public Class FactorPrintM
         If DefineFactor = False Then Exit Sub
         ' Modifiers are tested in the order Shift, Ctrl, Alt, so Shift+Ctrl resizes the width
         ' instead of moving X. With Resize False, Shift and Alt leave the rectangle unchanged, so
-        ' group members follow a move without being resized.
+        ' group members follow a move without being resized. The margin's size is bounded by the
+        ' paper, every other size by the margin.
+        Dim Bound As Size = If(ActiveItem = ActiveItems.Margin, Paper, ActiveFactor.Margin.Size)
         If My.Computer.Keyboard.ShiftKeyDown = True Then
             If Resize = True Then
                 ' One wheel notch reports a Delta of 120, so each notch changes the value by 1,
                 ' and wheeling up (positive Delta) makes it smaller. Example: Width 40 with Delta
                 ' 120 gives 39, and with Delta -240 gives 42. The division is floating point and
                 ' CInt rounds half to even, so Delta 60 on Width 40 gives CInt(39.5) = 40 and
-                ' nothing changes. A result outside 5 to Margin.Width - 1 becomes Margin.Width
-                ' when Delta is positive and 5 otherwise, so going below 5 jumps to the full
-                ' margin width and going past the margin drops back to 5.
+                ' nothing changes. A result outside 5 to Bound.Width - 1 stops at 5 when Delta is
+                ' positive and at Bound.Width otherwise.
                 Dim Num As Integer = CInt(Loc.Width - e.Delta / 120)
                 'For Resize Of controls (Shift-Wheel)
-                If Num >= 5 AndAlso Num < ActiveFactor.Margin.Width Then
+                If Num >= 5 AndAlso Num < Bound.Width Then
                     Loc.Width = Num
                 ElseIf e.Delta > 0 Then
-                    Loc.Width = ActiveFactor.Margin.Width
-                Else
                     Loc.Width = 5
+                Else
+                    Loc.Width = Bound.Width
                 End If
             End If
         ElseIf My.Computer.Keyboard.CtrlKeyDown = True Then
-            ' X and Y use the same step of 1 per notch and the same out-of-range rule as the
-            ' width, with 0 as the minimum and Margin.Width or Margin.Height as the maximum.
+            ' X and Y use the same step of 1 per notch, with 0 as the minimum and Margin.Width or
+            ' Margin.Height as the maximum. A result outside that range becomes the maximum when
+            ' Delta is positive and 0 otherwise, so a field at one edge jumps to the other.
             Dim Num As Integer = CInt(Loc.X - e.Delta / 120)
             'Move X
             If Num >= 0 AndAlso Num < ActiveFactor.Margin.Width Then
@@ -44,12 +46,12 @@ Partial Public Class FactorPrintM
                 ' The wheel lets the height reach 0, while the arrow keys never take it below 2.
                 Dim Num As Integer = CInt(Loc.Height - e.Delta / 120)
                 'For Change Height Of Line
-                If Num >= 0 AndAlso Num < ActiveFactor.Margin.Height Then
+                If Num >= 0 AndAlso Num < Bound.Height Then
                     Loc.Height = Num
                 ElseIf e.Delta > 0 Then
-                    Loc.Height = ActiveFactor.Margin.Height
-                Else
                     Loc.Height = 0
+                Else
+                    Loc.Height = Bound.Height
                 End If
             End If
         Else
@@ -126,6 +128,7 @@ Partial Public Class FactorPrintM
                 MoveLocation(ActiveFactor.BuyerFaxLblLoc, e, False)
                 MoveLocation(ActiveFactor.BuyerFinancialCodeLoc, e, False)
                 MoveLocation(ActiveFactor.BuyerFinancialCodeLblLoc, e, False)
+                MoveLocation(ActiveFactor.BuyerSignLoc, e, False)
                 MoveLocation(ActiveFactor.BuyerTelLoc, e, False)
                 MoveLocation(ActiveFactor.BuyerTelLblLoc, e, False)
                 MoveLocation(ActiveFactor.BuyerTitleLoc, e, False)
@@ -172,6 +175,10 @@ Partial Public Class FactorPrintM
                 MoveLocation(ActiveFactor.BuyerShenasLoc, e)
             Case ActiveItems.BuyerShenasLbl
                 MoveLocation(ActiveFactor.BuyerShenasLblLoc, e)
+            Case ActiveItems.BuyerPosti
+                MoveLocation(ActiveFactor.BuyerPostiLoc, e)
+            Case ActiveItems.BuyerPostiLbl
+                MoveLocation(ActiveFactor.BuyerPostiLblLoc, e)
             Case ActiveItems.DateOf
                 MoveLocation(ActiveFactor.DateLoc, e)
             Case ActiveItems.DateOfLbl
@@ -325,6 +332,10 @@ Partial Public Class FactorPrintM
                 MoveLocation(ActiveFactor.SellerShenasLoc, e)
             Case ActiveItems.SellerShenasLbl
                 MoveLocation(ActiveFactor.SellerShenasLblLoc, e)
+            Case ActiveItems.SellerPosti
+                MoveLocation(ActiveFactor.SellerPostiLoc, e)
+            Case ActiveItems.SellerPostiLbl
+                MoveLocation(ActiveFactor.SellerPostiLblLoc, e)
             Case ActiveItems.SellType
                 MoveLocation(ActiveFactor.SellTypeLoc, e)
             Case ActiveItems.ValueSum
@@ -411,11 +422,13 @@ Partial Public Class FactorPrintM
 
     Private Sub MoveLocation(ByRef Loc As Rectangle, ByVal e As KeyEventArgs, Optional Resize As Boolean = True)
         If DefineFactor = False Then Exit Sub
+        Dim Bound As Size = If(ActiveItem = ActiveItems.Margin, Paper, ActiveFactor.Margin.Size)
         Select Case e.KeyCode
             Case Keys.Up
                 ' e.Modifiers must equal Shift exactly, so Shift with Ctrl or Alt moves the field
                 ' instead of resizing it. With Shift, Up and Down keep the height between 2 and
-                ' Margin.Height. Without Shift, Y stays between 0 and Margin.Height.
+                ' Bound.Height (the paper for the margin). Without Shift, Y stays between 0 and
+                ' Margin.Height.
                 If e.Modifiers = Keys.Shift Then
                     'Height Of Line
                     If Resize AndAlso Loc.Height > 2 Then Loc.Height -= 1
@@ -426,7 +439,7 @@ Partial Public Class FactorPrintM
             Case Keys.Down
                 If e.Modifiers = Keys.Shift Then
                     'Height Of Line
-                    If Resize AndAlso Loc.Height < ActiveFactor.Margin.Height Then Loc.Height += 1
+                    If Resize AndAlso Loc.Height < Bound.Height Then Loc.Height += 1
                 Else
                     If Loc.Y < ActiveFactor.Margin.Height Then Loc.Y += 1
                 End If
@@ -454,7 +467,7 @@ Partial Public Class FactorPrintM
                 e.Handled = True
             Case Keys.Right
                 If e.Modifiers = Keys.Shift Then
-                    If Resize AndAlso Loc.Width < ActiveFactor.Margin.Width Then
+                    If Resize AndAlso Loc.Width < Bound.Width Then
                         Loc.Width += 1
                         ' The matching growth steps are the same sizes (12, 11, 10) and have no
                         ' lower limit of 20. Example: financial code width 30 becomes 42.

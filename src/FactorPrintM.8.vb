@@ -64,6 +64,7 @@ Partial Public Class FactorPrintM
                     MoveLocation(ActiveFactor.BuyerFaxLblLoc, NewLoc)
                     MoveLocation(ActiveFactor.BuyerFinancialCodeLoc, NewLoc)
                     MoveLocation(ActiveFactor.BuyerFinancialCodeLblLoc, NewLoc)
+                    MoveLocation(ActiveFactor.BuyerSignLoc, NewLoc)
                     MoveLocation(ActiveFactor.BuyerTelLoc, NewLoc)
                     MoveLocation(ActiveFactor.BuyerTelLblLoc, NewLoc)
                     MoveLocation(ActiveFactor.BuyerTitleLoc, NewLoc)
@@ -491,14 +492,13 @@ Partial Public Class FactorPrintM
             Exit Sub
         End If
         Try
-            Dim file As TextReader = New StreamReader(filePathName)
-            ' The file content becomes the active definition. The paper is then resized and
-            ' repainted for the new layout.
-            FormDefinition = file.ReadToEnd()
-            SetPictureSize()
-            Refresh()
-            file.Close()
-            file.Dispose()
+            Using file As TextReader = New StreamReader(filePathName)
+                ' The file content becomes the active definition. The paper is then resized and
+                ' repainted for the new layout.
+                FormDefinition = file.ReadToEnd()
+                SetPictureSize()
+                Refresh()
+            End Using
             AzMsgBox.Show("اطلاعات تعریف چاپ فاکتور بازخوانی شد." & vbCr & vbCr &
                           "<B><BLU>" & txtFileName.Text & "</BLU></B>")
         Catch ex As Exception

@@ -95,6 +95,11 @@ Public Class DesignTests
         Design(Sub(f, a)
                    f.miMargins.PerformClick()
                    Assert.Equal(ActiveItems.Margin, f.ActiveItem)
+                   ' The margin grows within the paper.
+                   Dim margin = a.Margin
+                   Raise(f, "OnKeyDown", New KeyEventArgs(Keys.Right Or Keys.Shift))
+                   Raise(f, "OnKeyDown", New KeyEventArgs(Keys.Down Or Keys.Shift))
+                   Assert.Equal(margin.Size + New Size(1, 1), a.Margin.Size)
                    Dim defaults = CType(Member(f, "DefaultDef"), String())
                    For Each item In {f.miInitialState, f.miInitialState2}
                        a.TitleLoc.X = 5

@@ -25,6 +25,43 @@ Public Class FactorPrintMTests
     End Sub
 
     <Fact>
+    Public Sub LastPageOfTheSecondInvoiceHoldsItsLastRows()
+        AddInvoice(1, 3)
+        AddInvoice(2, 30)
+        Using f As New FactorPrintM
+            ShowAndRun(f, Function(x) x.ShowDialog(LoadInvoices(1, 2)), Sub(x)
+                x.cbPageNumber.SelectedIndex = x.cbPageNumber.Items.Count - 1
+                Paint(x)
+                Dim a = CType(Member(x, "ActiveFactor"), FactorDefinitionType)
+                Assert.True(a.DetailLoc.Height > a.DetailTitleHeight + a.ItemHeight)
+            End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWithoutRowsDrawsWithUnitsInTitles()
+        AddInvoice(4, 0)
+        SharedData.AppConfig.Factor.Use2Unit = True
+        SharedData.AppConfig.Factor.UniqueUnit = True
+        Using f As New FactorPrintM
+            ShowAndRun(f, Function(x) x.ShowDialog(LoadInvoices(4)), Sub(x) Assert.False(CBool(Member(x, "Painting"))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FieldsWithoutTextDrawNothing()
+        AddInvoice(1, 1)
+        Using f As New FactorPrintM, bmp As New Bitmap(100, 100), gr = Graphics.FromImage(bmp)
+            ShowAndRun(f, Function(x) x.ShowDialog(LoadInvoices(1)), Sub(x)
+                Dim font = CType(Member(x, "ActiveFactor"), FactorDefinitionType).ValueFont, r As New Rectangle(0, 0, 20, 5)
+                Assert.True(x.DrawText(gr, False, font, r, Nothing))
+                Assert.True(x.DrawText45(gr, False, font, r, Nothing))
+                Assert.True(x.DrawTextWithRec(gr, False, font, r, Nothing, Nothing, 5))
+            End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LayoutTextIsReadAndWrittenBack()
         AddInvoice(1, 3)
         Using f As New FactorPrintM
@@ -79,6 +116,10 @@ Public Class FactorPrintMTests
                 Assert.Equal("ثبت موفق در مودیان(تکراری)", Member(x, "TaxStatus"))
                 Assert.Equal(1002L, Member(x, "IrNumber"))
                 Assert.Equal("77", Member(x, "CreatedTo"))
+                ' A row that does not say whether it came from a warehouse has no warehouse number.
+                CType(Member(x, "dsMain"), AccWinData.dsFactor).AccFactor(0)("FromWarehouse") = DBNull.Value
+                CType(Member(x, "pnlPaper"), Control).Refresh()
+                Assert.Equal("ندارد", Member(x, "CreatedFrom"))
             End Sub)
         End Using
     End Sub

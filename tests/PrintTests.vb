@@ -69,6 +69,21 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub OtherPaperIsToldInHundredthsOfAnInch()
+        Using f = NewForm()
+            ShowAndRun(f, Function(x) x.ShowDialog(LoadInvoices(1)), Sub(x)
+                ' A3 landscape matches no listed paper and goes as a custom size.
+                SetMember(x, "Paper", New Size(420, 297))
+                SetMember(x, "IsAutoPrint", True)
+                x.btnPrint.PerformClick()
+                With x.PrintDocument1.DefaultPageSettings.PaperSize
+                    Assert.Equal({1169, 1654}, {Math.Min(.Width, .Height), Math.Max(.Width, .Height)})
+                End With
+            End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PageButtonsStepWithinThePages()
         Using f As New FactorPrintM
             ShowAndRun(f, Function(x) x.ShowDialog(LoadInvoices(1, 2)), Sub(x)
