@@ -3,13 +3,21 @@ Imports AccWin.AccTools
 Partial Public Class FactorPrintM
     Inherits AccWin.AccTools.BaseFormRad
 
+    ''' <summary>
+    ''' The largest size the wheel or the arrow keys give the selected item: the paper for the
+    ''' margin, the margin for every other item.
+    ''' </summary>
+    Private ReadOnly Property Bound As Size
+        Get
+            Return If(ActiveItem = ActiveItems.Margin, Paper, ActiveFactor.Margin.Size)
+        End Get
+    End Property
+
     Private Sub MoveLocation(ByRef Loc As Rectangle, ByVal e As MouseEventArgs, Optional Resize As Boolean = True)
         If DefineFactor = False Then Exit Sub
         ' Modifiers are tested in the order Shift, Ctrl, Alt, so Shift+Ctrl resizes the width
         ' instead of moving X. With Resize False, Shift and Alt leave the rectangle unchanged, so
-        ' group members follow a move without being resized. The margin's size is bounded by the
-        ' paper, every other size by the margin.
-        Dim Bound As Size = If(ActiveItem = ActiveItems.Margin, Paper, ActiveFactor.Margin.Size)
+        ' group members follow a move without being resized.
         If My.Computer.Keyboard.ShiftKeyDown = True Then
             If Resize = True Then
                 ' One wheel notch reports a Delta of 120, so each notch changes the value by 1,
@@ -422,7 +430,6 @@ Partial Public Class FactorPrintM
 
     Private Sub MoveLocation(ByRef Loc As Rectangle, ByVal e As KeyEventArgs, Optional Resize As Boolean = True)
         If DefineFactor = False Then Exit Sub
-        Dim Bound As Size = If(ActiveItem = ActiveItems.Margin, Paper, ActiveFactor.Margin.Size)
         Select Case e.KeyCode
             Case Keys.Up
                 ' e.Modifiers must equal Shift exactly, so Shift with Ctrl or Alt moves the field
