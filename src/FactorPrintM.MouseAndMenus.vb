@@ -1,10 +1,7 @@
 Imports System.Drawing.Printing
 Imports System.IO
-Imports AccReports
 Imports System.ComponentModel
-Imports AccTools
 Imports FenletorLib
-Imports Telerik.WinControls.UI
 Imports AccWin.AccTools
 Imports System.Math
 Imports System.Drawing.Text
@@ -12,15 +9,6 @@ Imports AccWinData
 
 Partial Public Class FactorPrintM
     Inherits BaseFormRad
-
-#Region "   Main Variables"
-
-
-
-#End Region
-#Region "   Definition Variables"
-
-#End Region
 
 
     Private Sub pnlPaper_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlPaper.MouseUp

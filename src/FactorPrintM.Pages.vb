@@ -1,16 +1,10 @@
 Imports System.ComponentModel
 Imports AccWin.AccTools
 Imports AccWinData.dsFactor
-Imports AzUtilities
 Imports AccWinData
-Imports AccountingData
 Partial Public Class FactorPrintM
     Inherits AccTools.BaseFormRad
     
-#Region "Variables"
-    
-#End Region
-
 #Region "Others"
 
     Private Sub CalculatePages()

@@ -5,19 +5,11 @@ Imports System.Drawing.Printing
 Imports System.Drawing.Text
 Imports AccWin.AccTools
 Imports AccWin.AccTools.AccTypes
-Imports AccWin.AccTools.BaseForm
-Imports AccWin.AccTools.CalculationUnit
 Imports AccWin.AccTools.Common
 Imports AccWin.AccTools.DefinitionTools
 Imports AccWin.AccTools.SharedData
-Imports AccWin.AccTools.StringConvertor
 Imports AzimiLib
 Imports AccWinData
-Imports Telerik.WinControls
-Imports Tax
-Imports CrystalDecisions.CrystalReports.Engine
-Imports AccWin.AccTools.Reports
-Imports CrystalDecisions.ReportSource
 
 Partial Public Class FactorPrintM
     Inherits AccWin.AccTools.BaseFormRad

@@ -4,12 +4,8 @@ Imports System.IO
 Imports System.Math
 Imports AccWin.AccTools
 
-Imports AccWin.Tax
 Imports AccWinData
 Imports AccWinData.dsFactor
-Imports Telerik.WinControls
-Imports Telerik.WinControls.Enumerations
-Imports Telerik.WinControls.UI
 
 Partial Public Class FactorPrintM
     Inherits BaseFormRad
