@@ -17,8 +17,6 @@ Partial Public Class FactorPrintM
         Dim tmp As RectangleF
         _IsScreen = IsScreen
         Dim r As Rectangle = New Rectangle
-
-        nText += 1
         Dim Even As Boolean
         Dim haml As Boolean
         Dim ft As AccConfigurationValues.FactorFormatType
@@ -793,15 +791,12 @@ Partial Public Class FactorPrintM
                         Total As Decimal = 0,
                         sumMaliat As Decimal = 0,
                         SumDiscont As Decimal = 0,
-                        sumRowDiscont As Decimal = 0,
                         sumHaml As Decimal = 0,
                         sumDiscontFRows As Decimal = 0,
-                        sumMaliatAvarezFRows As Decimal = 0,
                         sumFHaml As Decimal = 0,
                         PritPay As Decimal = 0,
                         sumValue2Body As Decimal = 0,
-                        sumValue2Line As Decimal = 0,
-                        NetPriceSum As Decimal = 0
+                        sumValue2Line As Decimal = 0
 
                     ' These sums run over every row of the invoice, not just the rows on this
                     ' page. The sum row and the footer therefore show invoice totals on
@@ -814,7 +809,6 @@ Partial Public Class FactorPrintM
                         If dr.IsDiscontNull Then dr.Discont = 0
 
                         summary += dr.DiscontTotal
-                        NetPriceSum += dr.NetPrice
                         sumValue2Body += dr.Request
 
                         If Not dr.IsValue2Null Then sumValue2Line += dr.Value2
@@ -839,11 +833,7 @@ Partial Public Class FactorPrintM
 
                         End If
 
-                        Dim rowSum As Decimal = dr.SumInFactor
-
                         If haml Then
-                            sumMaliatAvarezFRows += dr.MaliatAvarez
-                            sumRowDiscont += dr.Discont
                             sumDiscontFRows += dr.DiscontTotal
                             summaryGand += dr.GrandTotal
                             summaryMaliat2 += dr.MaliatAvarez
@@ -1508,9 +1498,6 @@ Partial Public Class FactorPrintM
                     ' code. The invoice number, tax values, form numbers and side text are
                     ' skipped too. Only the values drawn above appear on such a page.
                     If ft <> AccConfigurationValues.FactorFormatType.PrePrinted Then
-                        ' nText goes up once per call and comes down here once for each
-                        ' invoice drawn on a layout that is not pre-printed.
-                        nText -= 1
                         ' ms is the size of the side-strip title in VerticalTitleFont. Its
                         ' height becomes the width of the side strip, or the height of the top
                         ' strip with PrintSellerBuyerAlone.
@@ -2315,7 +2302,7 @@ Partial Public Class FactorPrintM
 
                     ' Watermarks are chosen per DefineType and drawn last, over everything
                     ' else on the page.
-                    If SharedData.AppConfig.Factor.ShowWatermakImage(DefineType) Then DrawWaretmarkImage(gr, .Margin, .WatermarkImg)
+                    If SharedData.AppConfig.Factor.ShowWatermakImage(DefineType) Then DrawWatermarkImage(gr, .Margin, .WatermarkImg)
 
                     If SharedData.AppConfig.Factor.ShowWatermakText(DefineType) Then
                         If DrawText45(gr, False, .TitleFont, .Margin, Common.FactorFormName(DefineType, 1)) = False Then Exit Sub

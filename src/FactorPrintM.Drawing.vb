@@ -64,8 +64,6 @@ EndOfFunc:
     End Function
     'رسم ستون متن
     Function DrawText(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Optional Container As Rectangle = Nothing) As Boolean
-        dt += 1
-
         ' A zero or negative size becomes 5 x 3, so such fields pass the height check below and
         ' still print. Only heights of 1 or 2 are hidden outside design mode.
         If Loc.Width <= 0 Then Loc.Width = 5
@@ -115,7 +113,7 @@ EndOfFunc:
     End Function
     'رسم فاکتور مشتری
     Function DrawTextWithRec(gr As Graphics, IsActive As Boolean, ItemFont As Font, Loc As Rectangle, Text As String, Container As Rectangle, MaxDigit As Integer) As Boolean
-        dt += 1 : If Text Is Nothing Then Return True
+        If Text Is Nothing Then Return True
         Text = Text.Trim
         ' Rounds the width to a whole multiple of MaxDigit so every digit box gets the same width.
         ' For example, width 100 with 7 digits gives CInt(14.29) = 14 per box, so the width
@@ -198,7 +196,7 @@ EndOfFunc:
         Return True
     End Function
     'رسم واتر مارک به صورت تصویر
-    Function DrawWaretmarkImage(gr As Graphics, Loc As Rectangle, ImageFile() As Byte) As Boolean
+    Function DrawWatermarkImage(gr As Graphics, Loc As Rectangle, ImageFile() As Byte) As Boolean
         If ImageFile Is Nothing Then Return True
         If Loc.Height <= 2 AndAlso Not DefineFactor Then Return True
         Dim rect As RectangleF
@@ -243,7 +241,6 @@ EndOfFunc:
     End Sub
     Sub DrawRoundedRectangle(ByVal objGraphics As Graphics, ByVal UsePen As Pen, ByVal Loc As RectangleF, ByVal m_diameter As Integer)
 
-        Dim Lox As RectangleF = Loc
         ' Clamps the corner diameter to the shorter side so the arcs never overrun the rectangle.
         ' For example, diameter 20 on a 50 x 12 box becomes 12.
         If m_diameter > Loc.Width Then m_diameter = Loc.Width
@@ -259,17 +256,17 @@ EndOfFunc:
         ' of 7 gives CInt(3.5) = 4.
         objGraphics.DrawLine(UsePen, Loc.X + CInt(m_diameter / 2.0F), Loc.Y, Loc.X + Loc.Width - CInt(m_diameter / 2.0F), Loc.Y)
 
-        leftTop.X = Lox.Right - m_diameter
+        leftTop.X = Loc.Right - m_diameter
 
         If m_diameter > 0 Then objGraphics.DrawArc(UsePen, leftTop, 270.0F, 90.0F)
         objGraphics.DrawLine(UsePen, Loc.X + Loc.Width, Loc.Y + CInt(m_diameter / 2.0F), Loc.X + Loc.Width, Loc.Y + Loc.Height - CInt(m_diameter / 2.0F))
 
-        leftTop.Y = Lox.Bottom - m_diameter
+        leftTop.Y = Loc.Bottom - m_diameter
 
         If m_diameter > 0 Then objGraphics.DrawArc(UsePen, leftTop, 0.0F, 90.0F)
         objGraphics.DrawLine(UsePen, Loc.X + CInt(m_diameter / 2.0F), Loc.Y + Loc.Height, Loc.X + Loc.Width - CInt(m_diameter / 2.0F), Loc.Y + Loc.Height)
 
-        leftTop.X = Lox.Left
+        leftTop.X = Loc.Left
         If m_diameter > 0 Then objGraphics.DrawArc(UsePen, leftTop, 90.0F, 90.0F)
         objGraphics.DrawLine(UsePen, Loc.X, Loc.Y + CInt(m_diameter / 2.0F), Loc.X, Loc.Y + Loc.Height - CInt(m_diameter / 2.0F))
 

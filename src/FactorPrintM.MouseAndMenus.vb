@@ -334,8 +334,7 @@ Partial Public Class FactorPrintM
 #End Region
 
     Private Sub miNewDef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        miNewDef = DirectCast(sender, ToolStripMenuItem)
-        Dim Index As Int64 = CLng(miNewDef.Tag)
+        Dim Index As Int64 = CLng(DirectCast(sender, ToolStripMenuItem).Tag)
         ' The chosen stored layout text replaces the current definition. ApplyOptions and
         ' SetLocations then redraw the paper with the sample invoice.
         FormDefinition = dsDefinition.FindByID(Index).Description.Trim()
@@ -348,7 +347,7 @@ Partial Public Class FactorPrintM
         ' every opening, so the list follows dsDefinition.
         While miOptions.DropDownItems.Count > 6 : miOptions.DropDownItems.RemoveAt(6) : End While
         For Each selRow As dsApplication.SmallListsRow In dsDefinition
-            miNewDef = New ToolStripMenuItem
+            Dim miNewDef = New ToolStripMenuItem
             miNewDef.Text = selRow.Title
             ' The row ID is carried in Tag and read back with CLng in miNewDef_Click.
             miNewDef.Tag = selRow.ID
@@ -378,7 +377,7 @@ Partial Public Class FactorPrintM
             ' menu shows the bare name that btnLoadFile expects. For example, with DefFilePath
             ' "C:\D" (length 4) and file "C:\D\abc.pdef" (length 13), the result is Substring(5,
             ' 13 - 4 - 6) = "abc". This assumes DefFilePath has no trailing separator.
-            miNewDef = New ToolStripMenuItem With {.Text = selFile.Substring(DefFilePath.Length + 1, selFile.Length - DefFilePath.Length - 6)}
+            Dim miNewDef = New ToolStripMenuItem With {.Text = selFile.Substring(DefFilePath.Length + 1, selFile.Length - DefFilePath.Length - 6)}
             AddHandler miNewDef.Click, AddressOf miOpenDef_Click
             miFile.DropDownItems.Add(miNewDef)
         Next
@@ -453,8 +452,7 @@ Partial Public Class FactorPrintM
             ' The whole definition is written as a single text. StreamWriter uses UTF-8 by
             ' default, which StreamReader reads back in btnLoadFile.
             Dim file As New StreamWriter(filePathName, False)
-            Dim fm As String = FormDefinition
-            file.Write(fm)
+            file.Write(FormDefinition)
             file.Close()
             file.Dispose()
             AzMsgBox.Show("تعریف چاپ فاکتور در فایل زیر ذخیره شد." & vbCr & vbCr & filePathName)

@@ -171,7 +171,6 @@ Partial Public Class FactorPrintM
     Private Sub FactorPrintM_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         tspHelp.Text = String.Empty
         AppConfig = New AccConfigurationValues()
-        Dim m_Para1 As AccTools.AccConfigurationValues.ReportConfigType = AppConfig.Factor
         ' Settings are saved on every close, whatever the dialog result.
         AppConfig.Save(0)
     End Sub

@@ -409,7 +409,6 @@ Partial Public Class FactorPrintM
         ' zero-size clip skips the work. Nothing resets the flag if CalculatePages or DrawItems
         ' throws, and then every later Paint exits at once.
         Painting = True
-        Dim Current = cbPageNumber.SelectedIndex
         CalculatePages()
         DrawPage(e.Graphics, True)
         Painting = False

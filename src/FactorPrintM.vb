@@ -60,14 +60,12 @@ Partial Public Class FactorPrintM
     Private MyPen As New Pen(Color.Black, 0.5)
     Private ReadOnly ActivePen As New Pen(Color.Maroon, 1)
     Private _IsScreen As Boolean = False
-    Dim nText As Integer = 0
     Private SignPictureBytes As MemoryStream = Nothing
     Private SignImage As Image = Nothing
     Private HeaderPictureBytes As MemoryStream = Nothing
     Private HeaderImage As Image = Nothing
     Private LogoPictureBytes As MemoryStream = Nothing
     Private logoImage As Image = Nothing
-    Dim dt As Integer = 0
 
     Public ActiveItem As ActiveItems
     Private MouseDownStart As Point
@@ -88,7 +86,6 @@ Partial Public Class FactorPrintM
     ''' the running executable.
     ''' </summary>
     Private ReadOnly DefFilePath As String = Application.StartupPath + "\FactorPrint"
-    Friend WithEvents miNewDef As ToolStripMenuItem
 
     Public Sub New()
         InitializeComponent()
