@@ -77,17 +77,15 @@ Partial Public Class FactorPrintM
                         FactorRow = dsMain.AccFactor.FindByID(factorItem.ID)
                     End If
 
-                    ' BackColor and ForeColor hold this invoice's page range, not colours. By
-                    ' the test below, ForeColor (toPage) is the first page index and BackColor
-                    ' (fromPage) is the number of pages. With toPage 2 and fromPage 3, the
-                    ' invoice is drawn only for selected indexes 2, 3 and 4, and 4 is its last
-                    ' page.
-                    Dim fromPage = FactorRow.BackColor
-                    Dim toPage = FactorRow.ForeColor
+                    ' BackColor and ForeColor hold this invoice's page range, not colours, as
+                    ' CalculatePages sets them. With firstPage 2 and pageCount 3, the invoice
+                    ' is drawn only for selected indexes 2, 3 and 4, and 4 is its last page.
+                    Dim pageCount = FactorRow.BackColor
+                    Dim firstPage = FactorRow.ForeColor
 
-                    ' Skips invoices whose range toPage .. toPage + fromPage − 1 does not
+                    ' Skips invoices whose range firstPage .. firstPage + pageCount − 1 does not
                     ' contain the selected page index.
-                    If toPage + fromPage <= cbPageNumber.SelectedIndex OrElse cbPageNumber.SelectedIndex < toPage Then Continue For
+                    If firstPage + pageCount <= cbPageNumber.SelectedIndex OrElse cbPageNumber.SelectedIndex < firstPage Then Continue For
 
                     Try
                         ' Any error while resolving the person account, including a lookup
@@ -652,11 +650,11 @@ Partial Public Class FactorPrintM
                         Exit Sub
                     End If
 
-                    ' This is the invoice's last page when the selected index equals toPage +
-                    ' fromPage − 1. Further down, the test fromPage = SelectedIndex − toPage +
+                    ' This is the invoice's last page when the selected index equals firstPage +
+                    ' pageCount − 1. Further down, the test pageCount = SelectedIndex − firstPage +
                     ' 1 is the same condition rearranged. It gates the summary, its labels,
                     ' the description and, unless ShowSignAllPage is set, the signatures.
-                    Dim IsLastPage As Boolean = cbPageNumber.SelectedIndex = toPage + fromPage - 1
+                    Dim IsLastPage As Boolean = cbPageNumber.SelectedIndex = firstPage + pageCount - 1
 
                     ' This is the height available for the table on a page: from the table top
                     ' to the margin bottom, less 1. With Margin.Height 267 and DetailLoc.Top
@@ -680,7 +678,7 @@ Partial Public Class FactorPrintM
                         If SharedData.AppConfig.Factor.PrintFullPage OrElse DefineFactor Then
                             .DetailLoc.Height = WorkingHeigh
                         Else
-                            Dim k As Integer = cbPageNumber.SelectedIndex - toPage
+                            Dim k As Integer = cbPageNumber.SelectedIndex - firstPage
                             If k < 0 Then k = 0
                             k = k * Math.Floor((WorkingHeigh - .DetailTitleHeight) / .ItemHeight)
                             ' Past the last row, k is clamped to the row count, so the number
@@ -701,10 +699,10 @@ Partial Public Class FactorPrintM
                         Else
                             ' On the last page, outside full-page mode, the table shrinks to
                             ' the rows left, plus one for the sum row when haml is set. Take
-                            ' toPage 0, 22 rows per page, SelectedIndex 2 and 50 rows: k is 44
+                            ' firstPage 0, 22 rows per page, SelectedIndex 2 and 50 rows: k is 44
                             ' and 6 rows remain, or 7 with haml. The height is then 10 + 7 × 8
                             ' = 66.
-                            Dim k As Integer = (cbPageNumber.SelectedIndex - toPage) * Math.Floor((WorkingHeigh - .DetailTitleHeight) / .ItemHeight)
+                            Dim k As Integer = (cbPageNumber.SelectedIndex - firstPage) * Math.Floor((WorkingHeigh - .DetailTitleHeight) / .ItemHeight)
                             .DetailLoc.Height = Math.Min(WorkingHeigh, .DetailTitleHeight + (rws.Length - k + IIf(haml, 1, 0)) * .ItemHeight)
                             If .DetailLoc.Height < 0 Then .DetailLoc.Height = 0
                             ' Passes the gap between SummaryLoc.Top and the new table bottom
@@ -715,11 +713,11 @@ Partial Public Class FactorPrintM
                     End If
 
                     ' i is the 1-based invoice row where this page starts: (SelectedIndex −
-                    ' toPage) × rows per page + 1. When ShowSumAllPage is on, one ItemHeight
+                    ' firstPage) × rows per page + 1. When ShowSumAllPage is on, one ItemHeight
                     ' is reserved for the sum row before rows per page is counted. Take
                     ' WorkingHeigh 186, DetailTitleHeight 10, ItemHeight 8 and ShowSumAllPage:
                     ' rows per page is Floor(168 / 8) = 21, so page offset 2 starts at row 43.
-                    Dim i As Integer = ((cbPageNumber.SelectedIndex - toPage) * Math.Floor((WorkingHeigh - .DetailTitleHeight - IIf(SharedData.AppConfig.Factor.ShowSumAllPage, .ItemHeight, 0)) / .ItemHeight)) + 1
+                    Dim i As Integer = ((cbPageNumber.SelectedIndex - firstPage) * Math.Floor((WorkingHeigh - .DetailTitleHeight - IIf(SharedData.AppConfig.Factor.ShowSumAllPage, .ItemHeight, 0)) / .ItemHeight)) + 1
                     ' ind keeps the page's first row. The body loop restarts from it, and each
                     ' row's Y is computed from i − ind.
                     Dim ind As Integer = i
@@ -794,7 +792,7 @@ Partial Public Class FactorPrintM
                         sumHaml As Decimal = 0,
                         sumDiscontFRows As Decimal = 0,
                         sumFHaml As Decimal = 0,
-                        PritPay As Decimal = 0,
+                        PrePay As Decimal = 0,
                         sumValue2Body As Decimal = 0,
                         sumValue2Line As Decimal = 0
 
@@ -871,7 +869,7 @@ Partial Public Class FactorPrintM
                             ' or, with ShowSumAllPage, on every page. Its figures are invoice
                             ' totals, not page subtotals. Without haml there is no sum row,
                             ' and the loop simply goes on or ends.
-                            If SharedData.AppConfig.Factor.ShowSumAllPage OrElse fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                            If SharedData.AppConfig.Factor.ShowSumAllPage OrElse pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
 
                                 If haml Then
                                     buy.Y += .ItemHeight
@@ -1328,9 +1326,9 @@ Partial Public Class FactorPrintM
                     End If
 
                     If FactorRow.IsPrePaymentNull Then
-                        PritPay = 0
+                        PrePay = 0
                     Else
-                        PritPay = FactorRow.PrePayment
+                        PrePay = FactorRow.PrePayment
                     End If
 
                     If haml Then
@@ -1338,14 +1336,14 @@ Partial Public Class FactorPrintM
                         ' invoice-level Avarez (sumMaliat) is not added. Without haml, payable
                         ' = summary − discount + Avarez + Haml − prepayment, for example
                         ' 1,000,000 − 50,000 + 85,500 + 20,000 − 100,000 = 955,500.
-                        Total = summaryGand - SumDiscont + sumFHaml - PritPay
+                        Total = summaryGand - SumDiscont + sumFHaml - PrePay
                     Else
-                        Total = summary - SumDiscont + sumMaliat + sumFHaml - PritPay
+                        Total = summary - SumDiscont + sumMaliat + sumFHaml - PrePay
                     End If
 
                     StrFormat.Alignment = StringAlignment.Near
 
-                    If fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                    If pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
 
                         ' The cash and non-cash tick boxes are drawn only when SellTypeLoc
                         ' overlaps SummaryLoc, or in preview while selected. Moving the box
@@ -1413,7 +1411,7 @@ Partial Public Class FactorPrintM
                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.DiscontTotal, .SummaryDigitFont, .DiscontTotalLoc, sumDiscontFRows.ToString(NumFormat), .SummaryLoc) = False Then Exit Sub
 
                         If SharedData.AppConfig.Factor.ShowPrePayment Then
-                            If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.PrePay, .SummaryDigitFont, .PrePayLoc, PritPay.ToString(NumFormat), .SummaryLoc) = False Then Exit Sub
+                            If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.PrePay, .SummaryDigitFont, .PrePayLoc, PrePay.ToString(NumFormat), .SummaryLoc) = False Then Exit Sub
                         End If
 
                         If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.Payable, .PayableDigitFont, .PayableLoc, Total.ToString(NumFormat), .SummaryLoc) = False Then Exit Sub
@@ -1475,7 +1473,7 @@ Partial Public Class FactorPrintM
 
                     ' Draws the page number and page count at the bottom right of the margin
                     ' box, only for invoices longer than one page.
-                    If fromPage > 1 Then
+                    If pageCount > 1 Then
 
                         StrFormat.Alignment = StringAlignment.Far
 
@@ -1572,7 +1570,7 @@ Partial Public Class FactorPrintM
                                 lastLineY = buy.Y
                                 buy.Y += .ItemHeight
 
-                                If SharedData.AppConfig.Factor.ShowSumAllPage OrElse fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                                If SharedData.AppConfig.Factor.ShowSumAllPage OrElse pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
                                     If haml AndAlso buy.Y > .DetailLoc.Bottom - .ItemHeight + 1 Then
                                         buy.X = 0
                                         buy.Width = .DetailLoc.Width
@@ -1705,7 +1703,7 @@ Partial Public Class FactorPrintM
                             DrawLine(gr, IsScreen AndAlso ActiveItem = ActiveItems.DescriptionLine, buy.Right, .DetailLoc.Top, buy.Right, lastLineY)
                         End If
 
-                        If fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                        If pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
                             DrawRectangle(gr, IsScreen AndAlso ActiveItem = ActiveItems.Summary, .SummaryLoc)
                             ' SumWidth is used as the X position of the divider inside the
                             ' summary box.
@@ -1717,7 +1715,7 @@ Partial Public Class FactorPrintM
                             End If
                         End If
 
-                        If SharedData.AppConfig.Factor.ShowSignAllPage OrElse fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                        If SharedData.AppConfig.Factor.ShowSignAllPage OrElse pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
                             If SharedData.AppConfig.Factor.PrintSignBox OrElse (IsScreen AndAlso ActiveItem = ActiveItems.SellerSign) Then
                                 DrawRectangle(gr, IsScreen AndAlso ActiveItem = ActiveItems.SellerSign, .SellerSignLoc)
                             End If
@@ -2054,7 +2052,7 @@ Partial Public Class FactorPrintM
 
                         StrFormat.Alignment = StringAlignment.Far
 
-                        If fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                        If pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
 
                             If SharedData.AppConfig.Factor.PrintSum Then
 
@@ -2129,7 +2127,7 @@ Partial Public Class FactorPrintM
 
                         End If
 
-                        If SharedData.AppConfig.Factor.ShowSignAllPage OrElse fromPage = cbPageNumber.SelectedIndex - toPage + 1 Then
+                        If SharedData.AppConfig.Factor.ShowSignAllPage OrElse pageCount = cbPageNumber.SelectedIndex - firstPage + 1 Then
 
                             StrFormat.Alignment = StringAlignment.Center
                             StrFormat.LineAlignment = StringAlignment.Near

@@ -319,7 +319,7 @@ Partial Public Class FactorPrintM
         End If
     End Sub
 
-    Private Sub نمایشكلصفحهToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miFullPage.Click
+    Private Sub miFullPage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles miFullPage.Click
         SetAutoZoomRatio()
     End Sub
 
