@@ -27,19 +27,19 @@ Partial Public Class FactorPrintM
         ' are Standard, with haml only for 3. Any other value is PrePrinted, with haml for 4
         ' and 6 and row numbers (Even) for 5 and 6. Format 2 is therefore pre-printed with
         ' neither.
-        If ActiveFactor.PrintFormat = 0 Then
+        If ActiveFactor.PrintFormat = PrintFormats.eghtesadNovin Then
             ft = SharedData.AppConfig.Factor.FactorFormat
             haml = SharedData.AppConfig.Factor.UseNewTax
             Even = True
         Else
-            If ActiveFactor.PrintFormat = 1 OrElse ActiveFactor.PrintFormat = 3 Then
+            If ActiveFactor.PrintFormat = PrintFormats.pajoohesh OrElse ActiveFactor.PrintFormat = 3 Then
                 ft = AccConfigurationValues.FactorFormatType.Standard
                 Even = True
                 haml = (ActiveFactor.PrintFormat = 3)
             Else
                 ft = AccConfigurationValues.FactorFormatType.PrePrinted
                 haml = (ActiveFactor.PrintFormat = 4 Or ActiveFactor.PrintFormat = 6)
-                Even = (ActiveFactor.PrintFormat = 5 Or ActiveFactor.PrintFormat = 6)
+                Even = (ActiveFactor.PrintFormat = PrintFormats.SafeGostar Or ActiveFactor.PrintFormat = 6)
             End If
         End If
 
@@ -396,7 +396,7 @@ Partial Public Class FactorPrintM
                     ' person-as-seller part draws every field.
                     If DefineFactor OrElse SharedData.AppConfig.Factor.PrintSeller Then
 
-                        If DefineType < 8 Then
+                        If DefineType < AccTypes.FactorType.ProFactorBuy Then
 
                             ' The seller name is centred when its label is 2 units tall or
                             ' less, or lies outside SellerLoc. Otherwise it starts from the
@@ -537,7 +537,7 @@ Partial Public Class FactorPrintM
 
                     End If
 
-                    If DefineType < 8 Then
+                    If DefineType < AccTypes.FactorType.ProFactorBuy Then
 
                         StrFormat.Alignment = StringAlignment.Near
 

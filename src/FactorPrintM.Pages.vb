@@ -11,8 +11,8 @@ Partial Public Class FactorPrintM
         Dim ShowAcc As Boolean
         ' Format 0 follows the UseNewTax setting. Only formats 3, 4 and 6 set ShowAcc otherwise.
         Select Case ActiveFactor.PrintFormat
-            Case 0 : ShowAcc = SharedData.AppConfig.Factor.UseNewTax
-            Case 1, 3 : ShowAcc = ActiveFactor.PrintFormat = 3
+            Case PrintFormats.eghtesadNovin : ShowAcc = SharedData.AppConfig.Factor.UseNewTax
+            Case PrintFormats.pajoohesh, 3 : ShowAcc = ActiveFactor.PrintFormat = 3
             Case Else : ShowAcc = ActiveFactor.PrintFormat = 4 Or ActiveFactor.PrintFormat = 6
         End Select
         Dim FirstPageNumber As Integer = 0
