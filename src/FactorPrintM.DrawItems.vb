@@ -2153,20 +2153,20 @@ Partial Public Class FactorPrintM
                                 ' values are converted with CStr, without the group separators
                                 ' of NumFormat. An empty postal code or national ID is
                                 ' replaced with "1".
-                                Dim dety As String = Language.ReversNumFromStandardText(Language.StandardText(SharedData.AppConfig.Factor.QRCode))
+                                Dim qrText As String = Language.ReversNumFromStandardText(Language.StandardText(SharedData.AppConfig.Factor.QRCode))
 
-                                dety = dety.Replace(Language.StandardText("«جمعمبلغ»"), summary)
-                                dety = dety.Replace(Language.StandardText("«کدپستی»"), IIf(FactorRow.PersonCodePosti.Trim.Length = 0, "1", FactorRow.PersonCodePosti.Trim))
-                                dety = dety.Replace(Language.StandardText("«شناسهملی»"), IIf(FactorRow.PersonShenase.Trim.Length = 0, "1", FactorRow.PersonShenase.Trim))
-                                dety = dety.Replace(Language.StandardText("«جمعمقدار»"), sumValue2Body)
-                                dety = dety.Replace(Language.StandardText("«قابلپرداخت»"), Total)
-                                dety = dety.Replace(Language.StandardText("«جمعمالیات»"), summaryMaliat2)
-                                dety = dety.Replace(Language.StandardText("«شماره»"), FactorRow.Number)
-                                dety = dety.Replace(Language.StandardText("«جمعتخفیف»"), summarydiscont2)
-                                dety = dety.Replace(Language.StandardText("«تعداد»"), rws.Length)
-                                dety = dety.Replace(Language.StandardText("«تعدادبند»"), rws.Length)
-                                dety = dety.Replace(Language.StandardText("«تاريخ»"), d.Value(SharedData.AppConfig.Company.TarikhShamsi, False, Not SharedData.AppConfig.Company.TarikhBaGharn, "/"))
-                                dety = dety.Replace(Language.StandardText("«خریدار»"), PersonName)
+                                qrText = qrText.Replace(Language.StandardText("«جمعمبلغ»"), summary)
+                                qrText = qrText.Replace(Language.StandardText("«کدپستی»"), IIf(FactorRow.PersonCodePosti.Trim.Length = 0, "1", FactorRow.PersonCodePosti.Trim))
+                                qrText = qrText.Replace(Language.StandardText("«شناسهملی»"), IIf(FactorRow.PersonShenase.Trim.Length = 0, "1", FactorRow.PersonShenase.Trim))
+                                qrText = qrText.Replace(Language.StandardText("«جمعمقدار»"), sumValue2Body)
+                                qrText = qrText.Replace(Language.StandardText("«قابلپرداخت»"), Total)
+                                qrText = qrText.Replace(Language.StandardText("«جمعمالیات»"), summaryMaliat2)
+                                qrText = qrText.Replace(Language.StandardText("«شماره»"), FactorRow.Number)
+                                qrText = qrText.Replace(Language.StandardText("«جمعتخفیف»"), summarydiscont2)
+                                qrText = qrText.Replace(Language.StandardText("«تعداد»"), rws.Length)
+                                qrText = qrText.Replace(Language.StandardText("«تعدادبند»"), rws.Length)
+                                qrText = qrText.Replace(Language.StandardText("«تاريخ»"), d.Value(SharedData.AppConfig.Company.TarikhShamsi, False, Not SharedData.AppConfig.Company.TarikhBaGharn, "/"))
+                                qrText = qrText.Replace(Language.StandardText("«خریدار»"), PersonName)
 
                                 Dim item As String = ""
 
@@ -2188,28 +2188,28 @@ Partial Public Class FactorPrintM
 
                                 End If
 
-                                dety = dety.Replace(Language.StandardText("«کالا-»"), item)
+                                qrText = qrText.Replace(Language.StandardText("«کالا-»"), item)
 
-                                dety = dety.Replace(Language.StandardText("«کالا»"), Common.GetShortAccountName(item))
+                                qrText = qrText.Replace(Language.StandardText("«کالا»"), Common.GetShortAccountName(item))
 
                                 ' The unit price uses the configured Decimals. With Decimals
                                 ' 2, 1500 formats as "1,500.00" in the current culture.
-                                dety = dety.Replace(Language.StandardText("«فی»"), fi.ToString("N" & SharedData.AppConfig.Factor.Decimals))
+                                qrText = qrText.Replace(Language.StandardText("«فی»"), fi.ToString("N" & SharedData.AppConfig.Factor.Decimals))
 
                                 ' Only the first "[…]" in the filled template is evaluated
                                 ' with CalcFloat and replaced by its result. Any later
                                 ' brackets stay as text.
-                                If dety.Contains("[") AndAlso dety.Contains("]") Then
+                                If qrText.Contains("[") AndAlso qrText.Contains("]") Then
 
-                                    Dim fst As Integer = dety.IndexOf("[")
+                                    Dim fst As Integer = qrText.IndexOf("[")
 
-                                    Dim lst As Integer = dety.IndexOf("]", fst)
+                                    Dim lst As Integer = qrText.IndexOf("]", fst)
 
-                                    dety = dety.Substring(0, fst) & FenletorLib.Tools.CalcFloat(dety.Substring(fst + 1, lst - fst - 1).Trim) & dety.Substring(lst + 1)
+                                    qrText = qrText.Substring(0, fst) & FenletorLib.Tools.CalcFloat(qrText.Substring(fst + 1, lst - fst - 1).Trim) & qrText.Substring(lst + 1)
 
                                 End If
 
-                                Using qr = Tools.[Shared].GenerateQRCode(dety.ToString, Color.Black, Color.White)
+                                Using qr = Tools.[Shared].GenerateQRCode(qrText, Color.Black, Color.White)
                                     DrawImage(gr, False, bs, qr)
                                 End Using
 

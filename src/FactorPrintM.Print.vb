@@ -50,9 +50,9 @@ Partial Public Class FactorPrintM
         CalculatePages()
         ' The page count is ForeColor plus BackColor of the last AccFactor row, read after
         ' CalculatePages. This needs at least one AccFactor row.
-        Dim pi As Integer = dsMain.AccFactor(dsMain.AccFactor.Count - 1).ForeColor + dsMain.AccFactor(dsMain.AccFactor.Count - 1).BackColor
-        PrintDialog1.PrinterSettings.MaximumPage = pi
-        PrintDialog1.PrinterSettings.ToPage = pi
+        Dim MaxPage As Integer = dsMain.AccFactor(dsMain.AccFactor.Count - 1).ForeColor + dsMain.AccFactor(dsMain.AccFactor.Count - 1).BackColor
+        PrintDialog1.PrinterSettings.MaximumPage = MaxPage
+        PrintDialog1.PrinterSettings.ToPage = MaxPage
         PrintDialog1.PrinterSettings.DefaultPageSettings.Landscape = False
         Dim t As Drawing.Printing.PaperKind = Drawing.Printing.PaperKind.A4
         ' Paper is width x height in millimetres. A swapped pair means landscape. A3 is matched
