@@ -2245,7 +2245,7 @@ Partial Public Class FactorPrintM
                             ' A null TaxUID is written back as empty into the row itself.
                             If FactorRow.IsTaxUIDNull Then FactorRow.TaxUID = String.Empty
 
-                            If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.TaxRef, .ValueFont, .TaxRefLoc, FactorRow.TaxUID.ToString) = False Then Exit Sub
+                            If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.TaxRef, .ValueFont, .TaxRefLoc, FactorRow.TaxUID) = False Then Exit Sub
 
                             If DrawText(gr, IsScreen AndAlso ActiveItem = ActiveItems.TaxStatus, .ValueFont, .TaxStatusLoc, TaxStatus) = False Then Exit Sub
 

@@ -74,11 +74,6 @@ Partial Public Class FactorPrintM
     Private BypassKey As Boolean = False
     Private ZoomRatio As Single = 1
     Private ReadOnly FontSelect As New FontDialog
-    ''' <summary>
-    ''' Starts at -1, a value no real position takes before the first mouse move.
-    ''' </summary>
-    Private OldY As Integer = -1
-    Private PreviuseMouseLoc As Point
     Private ActiveID As Long = 0
 
     ''' <summary>
